@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="AdmissionRequistion.aspx.vb" Inherits="Casualty_AdmissionRequistion" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="../admissionrequistion.aspx.vb" Inherits="Casualty_AdmissionRequistion" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 
@@ -57,7 +57,7 @@
 
                         <asp:Repeater ID="Rptrpatientlist" runat="server">
                             <HeaderTemplate>
-                               
+                                <table id="Rptrpatientlist" style="width: 100%;"> <tbody>
                             </HeaderTemplate>
                             <ItemTemplate>
                                    
