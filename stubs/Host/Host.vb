@@ -55,6 +55,10 @@ Public Class ListenerWorkerRequest
         Return ""
     End Function
 
+    Public Overrides Function GetRawUrl() As String
+        Return _context.Request.RawUrl
+    End Function
+
     Public Overrides Function GetHttpVerbName() As String
         Return _context.Request.HttpMethod
     End Function
