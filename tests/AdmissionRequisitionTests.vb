@@ -24,6 +24,36 @@ Public Class AdmissionRequisitionTests
         Assert.DoesNotContain("H" & _mark, html)
     End Sub
 
+    <Fact>
+    Public Sub RefreshListsARequisitionAddedSinceTheListOpened()
+        Dim html As String = Open()
+        Dim added As String = Add("R" & _mark, HoCode)
+        Assert.Contains(added, Rows(PostBack(html, "btnRefresh")).Keys)
+    End Sub
+
+    <Fact>
+    Public Sub SaveClosesTheTickedRequisitions()
+        Dim first As String = Add("A" & _mark, HoCode), second As String = Add("B" & _mark, HoCode), other As String = Add("C" & _mark, HoCode)
+        Dim html As String = Open()
+        Dim page As String = PostBack(html, "btnSave", Rows(html)(first) & "chkReqClose", "on", Rows(html)(second) & "chkReqClose", "on")
+        Assert.Contains("ShowError('Info','Data Updated Successfully ')", page)
+        Assert.Equal({other}, Rows(page).Keys.Intersect({first, second, other}))
+        Assert.Equal(2L, Scalar("SELECT count(*) FROM admission_requisition WHERE vrq_slno IN (@p0, @p1) AND vrc_close = 'Y' AND vrc_closeduscode = @p2 " &
+                                "AND vrc_closeddate > localtimestamp - interval '1 minute'", CInt(first), CInt(second), Setting("UserCode")))
+        Assert.Equal("N", Scalar("SELECT vrc_close FROM admission_requisition WHERE vrq_slno = @p0", CInt(other)))
+    End Sub
+
+    <Fact>
+    Public Sub SaveClosesNothingWhenNoneIsTickedOrANumberIsBad()
+        Dim first As String = Add("A" & _mark, HoCode), second As String = Add("B" & _mark, HoCode)
+        Dim html As String = PostBack(Open(), "btnSave")
+        Assert.Contains("ShowError('Info','Select Any Row')", html)
+        ' The bad number comes second: the first row's update must be rolled back with it.
+        Dim page As String = PostBack(html, "btnSave", Rows(html)(first) & "chkReqClose", "on", Rows(html)(second) & "chkReqClose", "on", Rows(html)(second) & "hdslno", "x")
+        Assert.Contains("ShowError('Info','Data cannot be saved')", page)
+        Assert.Equal(0L, Scalar("SELECT count(*) FROM admission_requisition WHERE vrq_slno IN (@p0, @p1) AND vrc_close <> 'N'", CInt(first), CInt(second)))
+    End Sub
+
     Private Shared Function Setting(ByVal key As String) As String
         Return Config...<appSettings>.<add>.First(Function(s) s.@key = key).@value
     End Function
@@ -47,6 +77,24 @@ Public Class AdmissionRequisitionTests
 
     Private Function Open() As String
         Return _client.GetStringAsync(PageUrl).Result
+    End Function
+
+    ' Posts the page back as the browser does: its hidden fields, the given name and value pairs, and the event's target.
+    Private Function PostBack(ByVal html As String, ByVal target As String, ByVal ParamArray fields As String()) As String
+        Dim form As New Dictionary(Of String, String) From {{"__EVENTTARGET", target}}
+        For Each input As Match In Regex.Matches(html, "<input [^>]*type=""hidden""[^>]*>")
+            Dim name As String = Regex.Match(input.Value, "name=""([^""]*)""").Groups(1).Value
+            If Not form.ContainsKey(name) Then form(name) = Regex.Match(input.Value, "value=""([^""]*)""").Groups(1).Value
+        Next
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            form(fields(i)) = fields(i + 1)
+        Next
+        Return _client.PostAsync(PageUrl, New FormUrlEncodedContent(form)).Result.Content.ReadAsStringAsync().Result
+    End Function
+
+    ' The listed requisitions' numbers, each with its repeater row's name prefix.
+    Private Shared Function Rows(ByVal html As String) As Dictionary(Of String, String)
+        Return Regex.Matches(html, "name=""(Rptrpatientlist\$\w+\$)hdslno""[^>]*value=""(\d+)""").Cast(Of Match)().ToDictionary(Function(m) m.Groups(2).Value, Function(m) m.Groups(1).Value)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -10,6 +10,8 @@
     <link href="../css/EMRStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/jquery.datetimepicker.css" rel="stylesheet" type="text/css" />
+    <script src="../Scripts/jquery-1.10.2.js" type="text/javascript"></script>
+    <script src="../Scripts/Site.js" type="text/javascript"></script>
 
 </head>
 <body>
@@ -18,14 +20,14 @@
 
         Sys.Application.add_load(BindEventHandlers);
         function BindEventHandlers() {
-            $('#btnSave').click(function () {
+            $('#btnSave').off('click').click(function () {
                
                 var ID = [];
                
                 $('#Rptrpatientlist  tr').each(function (index) {
                     
                     
-                    if ($(this).find('#chkReqClose').prop('checked') == true) {
+                    if ($(this).find('[id*=chkReqClose]').prop('checked') == true) {
                         alert("Admission Requistion has been closed");
                         return false;
                     }
