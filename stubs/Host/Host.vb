@@ -11,10 +11,6 @@ Public Class Host
         appHost.Serve(args(0))
     End Sub
 
-    Public Overrides Function InitializeLifetimeService() As Object
-        Return Nothing
-    End Function
-
     Public Sub Serve(ByVal port As String)
         Dim listener As New HttpListener()
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
