@@ -35,7 +35,8 @@ Public Class AdmissionRequisitionTests
     Public Sub SaveClosesTheTickedRequisitions()
         Dim first As String = Add("A" & _mark, HoCode), second As String = Add("B" & _mark, HoCode), other As String = Add("C" & _mark, HoCode)
         Dim html As String = Open()
-        Dim page As String = PostBack(html, "btnSave", Rows(html)(first) & "chkReqClose", "on", Rows(html)(second) & "chkReqClose", "on")
+        Dim listed As Dictionary(Of String, String) = Rows(html)
+        Dim page As String = PostBack(html, "btnSave", listed(first) & "chkReqClose", "on", listed(second) & "chkReqClose", "on")
         Assert.Contains("ShowError('Info','Data Updated Successfully ')", page)
         Assert.Equal({other}, Rows(page).Keys.Intersect({first, second, other}))
         Assert.Equal(2L, Scalar("SELECT count(*) FROM admission_requisition WHERE vrq_slno IN (@p0, @p1) AND vrc_close = 'Y' AND vrc_closeduscode = @p2 " &
@@ -49,7 +50,8 @@ Public Class AdmissionRequisitionTests
         Dim html As String = PostBack(Open(), "btnSave")
         Assert.Contains("ShowError('Info','Select Any Row')", html)
         ' The bad number comes second: the first row's update must be rolled back with it.
-        Dim page As String = PostBack(html, "btnSave", Rows(html)(first) & "chkReqClose", "on", Rows(html)(second) & "chkReqClose", "on", Rows(html)(second) & "hdslno", "x")
+        Dim listed As Dictionary(Of String, String) = Rows(html)
+        Dim page As String = PostBack(html, "btnSave", listed(first) & "chkReqClose", "on", listed(second) & "chkReqClose", "on", listed(second) & "hdslno", "x")
         Assert.Contains("ShowError('Info','Data cannot be saved')", page)
         Assert.Equal(0L, Scalar("SELECT count(*) FROM admission_requisition WHERE vrq_slno IN (@p0, @p1) AND vrc_close <> 'N'", CInt(first), CInt(second)))
     End Sub
