@@ -16,7 +16,7 @@ Partial Class Casualty_AdmissionRequistion
 
     Private Shared type As String = ""
     Dim _dt As New DataTable
-    Dim _CAAdmissionREqBLL As New CAAdmissionReqDAL()
+    Dim _CAAdmissionReqDAL As New CAAdmissionReqDAL()
     Dim _grenscript As New GenFunction
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -32,7 +32,7 @@ Partial Class Casualty_AdmissionRequistion
         _dt.Rows.Clear()
         Rptrpatientlist.DataSource = Nothing
         Rptrpatientlist.DataBind()
-        _dt = _CAAdmissionREqBLL.GetAdmissionRequisition(Session("HoCode"))
+        _dt = _CAAdmissionReqDAL.GetAdmissionRequisition(Session("HoCode"))
         Rptrpatientlist.DataSource = _dt
         Rptrpatientlist.DataBind()
 
