@@ -17,7 +17,7 @@ Partial Class Casualty_AdmissionRequistion
     Private Shared type As String = ""
     Dim _dt As New DataTable
     Dim _CAAdmissionReqDAL As New CAAdmissionReqDAL()
-    Dim _grenscript As New GenFunction
+    Dim _genFunction As New GenFunction
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The list is bound only on first load. On postback the repeater is rebuilt from view
@@ -54,7 +54,7 @@ Partial Class Casualty_AdmissionRequistion
         Try
             SaveAdmissionRequisition()
         Catch ex As Exception
-            _grenscript.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFunction.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
 
